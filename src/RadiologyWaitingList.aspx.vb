@@ -487,12 +487,14 @@ Partial Class Radiology_RadiologyWaitingList
             End Select
         End If
 
+        If e.Item.ItemType <> ListItemType.Footer Then
         Select Case hidMode.Value
             Case "A"
                 DirectCast(e.Item.FindControl("TdNurseHead"), HtmlTableCell).Visible = False
             Case "B"
                 DirectCast(e.Item.FindControl("TdNurseHead"), HtmlTableCell).Visible = True
         End Select
+        End If
     End Sub
 
     Protected Sub RptCompleted_ItemDataBound(sender As Object, e As System.Web.UI.WebControls.RepeaterItemEventArgs) Handles RptCompleted.ItemDataBound
@@ -543,12 +545,14 @@ Partial Class Radiology_RadiologyWaitingList
             End Select
         End If
 
+        If e.Item.ItemType <> ListItemType.Footer Then
         Select Case hidMode.Value
             Case "A"
                 DirectCast(e.Item.FindControl("TdNurseHead"), HtmlTableCell).Visible = False
             Case "B"
                 DirectCast(e.Item.FindControl("TdNurseHead"), HtmlTableCell).Visible = True
         End Select
+        End If
 
     End Sub
 

@@ -1,5 +1,5 @@
 <%@ Page Title="" Language="VB" MasterPageFile="~/Radiology/RadiologyMaster.master"
-    AutoEventWireup="false" Inherits="Radiology_RadiologyWaitingList" CodeFile="RadiologyWaitingList.aspx.vb" %>
+    AutoEventWireup="false" Inherits="Radiology_RadiologyWaitingList" %>
 
 <asp:Content ID="Content1" ContentPlaceHolderID="head" runat="Server">
 
@@ -96,7 +96,7 @@
                                         <input type="hidden" id="hidRaddocode" runat="server" value='<%# Container.DataItem("Raddocode") %>' />
                                         <input type="hidden" id="hidRadnurcode" runat="server" value='<%# Container.DataItem("Radnurcode") %>' />
                                     </td>
-                                    <td style="" title='<%# Container.DataItem("PT_NO") %>'>
+                                    <td style="" runat="server" title='<%# Container.DataItem("PT_NO") %>'>
                                         <%# Container.DataItem("PT_NO") %>
                                         <input type="hidden" id="hidPtno" runat="server" value='<%# Container.DataItem("PT_NO") %>' />
                                         <input type="hidden" id="HidEqCode" runat="server" value='<%# Container.DataItem("EQ_CODE") %>' />
@@ -104,26 +104,26 @@
                                         <input type="hidden" id="hidpdcode" runat="server" value='<%# Container.DataItem("PD_CODE") %>' />
                                         <input type="hidden" id="hidtoken" runat="server" value='<%# Container.DataItem("RDN_TOKEN") %>' />
                                     </td>
-                                    <td style="" title='<%# Container.DataItem("PTC_NAME") %>'>
+                                    <td style="" runat="server" title='<%# Container.DataItem("PTC_NAME") %>'>
                                         <%# IIf(IsDBNull(Container.DataItem("PTC_PATIENTIMAGENAME")), "<img src='../img/nophoto.png'  style='width:20px;vertical-align: bottom;' />", "<img src='" & Container.DataItem("PtImgPAth") & "/PatientPhoto/" & Container.DataItem("PTC_PATIENTIMAGENAME") & "' style='width:20px;vertical-align: bottom;'/>") %>
                                         <%# TrimData(Container.DataItem("PTC_NAME")) %>
                                     </td>
                                     <td style="">
                                         <%# Container.DataItem("PTC_MOBILE") %>
                                     </td>
-                                    <td style="word-break: break-all; width: 10%" title='<%# Container.DataItem("PDC_DESC") %>'>
+                                    <td style="word-break: break-all; width: 10%" runat="server" title='<%# Container.DataItem("PDC_DESC") %>'>
                                         <%# TrimData(Container.DataItem("PDC_DESC")) %>
                                     </td>
-                                    <td style="" title='<%# Container.DataItem("EQ_NAME") %>'>
+                                    <td style="" runat="server" title='<%# Container.DataItem("EQ_NAME") %>'>
                                         <%# TrimData(Container.DataItem("EQ_NAME")) %>
                                     </td>
-                                    <td style="" title='<%# Container.DataItem("DOC_NAME") %>'>
+                                    <td style="" runat="server" title='<%# Container.DataItem("DOC_NAME") %>'>
                                         <%# TrimData(Container.DataItem("DOC_NAME")) %>
                                     </td>
-                                    <td style="" id="TdNurseHead" title='<%# Container.DataItem("NUR_NAME") %>'>
+                                    <td style="" id="TdNurseHead" runat="server" title='<%# Container.DataItem("NUR_NAME") %>'>
                                         <%# TrimData(Container.DataItem("NUR_NAME")) %>
                                     </td>
-                                    <td style="" id="TdRemarksHead" title='<%# Container.DataItem("REMARKS") %>'>
+                                    <td style="" id="TdRemarksHead" runat="server" title='<%# Container.DataItem("REMARKS") %>'>
                                         <%# If(IsDBNull(Container.DataItem("REMARKS")) Or Container.DataItem("REMARKS").ToString.Trim.Length = 0, " ", TrimData(Container.DataItem("REMARKS"))) %>
                                     </td>
                                     <td style="">
@@ -151,7 +151,7 @@
                                             title='Treatment Summary' data-ptno='<%# Container.DataItem("PT_NO") %>' style="margin-top: 2px;
                                             margin-left: 10px; display: inline; padding: 1px; height: 14px;" />
                                     </td>
-                                    <td style="width: 40px !important;" id="tdItemBtn" class="Tdcallpatient">
+                                    <td style="width: 40px !important;" id="tdItemBtn" class="Tdcallpatient" runat="server">
                                         
                                         <div class="NewButton" id="btnCallPat" style="width: 30%; padding: 5px; margin: 2px;
                                             margin-left: 9px;" title="Call Patient" onclick="CallPatient(this);" runat="server">
@@ -209,7 +209,7 @@
                                         <input type="hidden" id="hidAbkslno" runat="server" value='<%# Container.DataItem("BK_SLNO") %>' />
                                         <input type="hidden" id="hidPtno" runat="server" value='<%# Container.DataItem("PT_NO") %>' />
                                     </td>
-                                    <td style="" title='<%# Container.DataItem("PT_NO") %>'>
+                                    <td style="" runat="server" title='<%# Container.DataItem("PT_NO") %>'>
                                         <%# Container.DataItem("PT_NO") %>
                                     </td>
                                     <td style="width: 10%">
@@ -219,19 +219,19 @@
                                     <td style="">
                                         <%# Container.DataItem("PTC_MOBILE") %>
                                     </td>
-                                    <td style="word-break: break-all; width: 10%" title='<%# Container.DataItem("PDC_DESC") %>'>
+                                    <td style="word-break: break-all; width: 10%" runat="server" title='<%# Container.DataItem("PDC_DESC") %>'>
                                         <%# TrimData(Container.DataItem("PDC_DESC")) %>
                                     </td>
-                                    <td style="" title='<%# Container.DataItem("EQ_NAME") %>'>
+                                    <td style="" runat="server" title='<%# Container.DataItem("EQ_NAME") %>'>
                                         <%# If(IsDBNull(Container.DataItem("EQ_NAME")) Or Container.DataItem("EQ_NAME").ToString.Trim.Length = 0, "", TrimData(Container.DataItem("EQ_NAME"))) %>
                                     </td>
-                                    <td style="" title='<%# Container.DataItem("DOC_NAME") %>'>
+                                    <td style="" runat="server" title='<%# Container.DataItem("DOC_NAME") %>'>
                                         <%# If(IsDBNull(Container.DataItem("DOC_NAME")) Or Container.DataItem("DOC_NAME").ToString.Trim.Length = 0, "", TrimData(Container.DataItem("DOC_NAME"))) %>
                                     </td>
-                                    <td style="" id="TdNurseHead" title='<%# Container.DataItem("NUR_NAME") %>'>
+                                    <td style="" id="TdNurseHead" runat="server" title='<%# Container.DataItem("NUR_NAME") %>'>
                                         <%# If(IsDBNull(Container.DataItem("NUR_NAME")) Or Container.DataItem("NUR_NAME").ToString.Trim.Length = 0, "", TrimData(Container.DataItem("NUR_NAME"))) %>
                                     </td>
-                                    <td style="" id="TdRemarksHead" title='<%# Container.DataItem("REMARKS") %>'>
+                                    <td style="" id="TdRemarksHead" runat="server" title='<%# Container.DataItem("REMARKS") %>'>
                                         <%# If(IsDBNull(Container.DataItem("REMARKS")) Or Container.DataItem("REMARKS").ToString.Trim.Length = 0, " ", TrimData(Container.DataItem("REMARKS"))) %>
                                     </td>
                                     <td style="">
@@ -253,7 +253,7 @@
                                     <td>
                                         <%# If(Container.DataItem("BMC_IPOP") = "O", "<div id='DivOP' class='OP Legend LGShadow' style='cursor: default;float:right;'>OP</div>", "<div id='DivIP' style='cursor: default;float:right;' class='IP Legend LGShadow'>IP</div>") %>
                                     </td>
-                                    <td style="" id="tdPacs">
+                                    <td style="" id="tdPacs" runat="server">
                                     </td>
                                     <td>                                        
                                         <%# IIf(Container.DataItem("Rbc_Priority") = "H", "<img src='../img/Priority03.png'  style='width:20px;vertical-align: bottom;'  title='High Priority' />", "") %>
