@@ -20,7 +20,7 @@ start() {
     [ -d src/node_modules ] || (cd src && npm install --no-audit --no-fund) || return 1
     [ -f $db ] || sqlite3 $db < src/App_Data/schema.sql || return 1
     mkdir -p .run
-    PATH="$PWD/stubs:$PATH" MONO_IOMAP=all nohup fastcgi-mono-server4 /applications=/:"$PWD/src" \
+    PATH="$PWD/stubs:$PATH" nohup fastcgi-mono-server4 /applications=/:"$PWD/src" \
         /socket=tcp:127.0.0.1:9000 > .run/mono.log 2>&1 &
     echo $! > .run/mono.pid
     nginx -p "$PWD/" -c nginx.conf || return 1
