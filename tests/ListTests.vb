@@ -71,6 +71,18 @@ Public Class ListTests
         Assert.Contains("rptArrived", site.Row("MB1"))
         Assert.DoesNotContain("AppointmentClass", site.Row("MB1"))
         Assert.Contains("class=""AppointmentClass"" title=""Appointment Time : 09:00 AM""", site.Row("MB2"))
+        Dim header As String = Text.RegularExpressions.Regex.Match(site.Html, "<thead>.*?</thead>", Text.RegularExpressions.RegexOptions.Singleline).Value
+        Assert.Equal(Text.RegularExpressions.Regex.Matches(header, "<th[ >]").Count, Text.RegularExpressions.Regex.Matches(site.Row("MB1"), "<td[ >]").Count)
+    End Sub
+
+    <Fact>
+    Public Sub ScriptsStylesAndImagesOfThePageAreServed()
+        Dim site As New Site
+        site.SignIn()
+        Dim client As New Net.Http.HttpClient With {.BaseAddress = New Uri("http://127.0.0.1:8080/Radiology/")}
+        For Each link As Text.RegularExpressions.Match In Text.RegularExpressions.Regex.Matches(site.Html, "(?:src|href)=['""](\.\./[^'""]+|[A-Za-z]+\.(?:js|css))['""]")
+            Assert.True(client.GetAsync(link.Groups(1).Value).Result.IsSuccessStatusCode, link.Groups(1).Value)
+        Next
     End Sub
 
     <Fact>

@@ -2,6 +2,7 @@
     AutoEventWireup="false" Inherits="Radiology_RadiologyWaitingList" %>
 
 <asp:Content ID="Content1" ContentPlaceHolderID="head" runat="Server">
+    <script src="RadiologyWaitingList.js"></script>
 
 </asp:Content>
 <asp:Content ID="Content2" ContentPlaceHolderID="ContentPlaceHolder1" runat="Server">
@@ -14,6 +15,7 @@
     <asp:UpdatePanel ID="UpdHome" runat="server">
         <ContentTemplate>
             <div class="SearchBar " style="height:100%; position:absolute; width:100%;">
+                        <div>
                         <asp:DropDownList ID="cmbMachine" TabIndex="1" Style="width: 30%;" runat="server"
                             AutoPostBack="True">
                         </asp:DropDownList>
@@ -22,6 +24,7 @@
                                 AutoPostBack="True">
                             </asp:DropDownList>
                         </div>
+                        <div>
                         <asp:DropDownList ID="CmbCateory" TabIndex="3" Style="width: 34%;" runat="server"
                             AutoPostBack="True">
                         </asp:DropDownList>
@@ -62,6 +65,12 @@
                                             <th style="width: 25px !important;">
                                                 Sl#
                                             </th>
+                                            <th style="">Patient No</th>
+                                            <th style="">Patient Name</th>
+                                            <th style="">Mobile</th>
+                                            <th style="">Procedure</th>
+                                            <th style="">Machine</th>
+                                            <th style="">Radiologist</th>
                                             <th style="" id="TdNurseHead" runat="server">
                                                 Nurse Name
                                             </th>
@@ -71,6 +80,10 @@
                                             <th style="" id="TimeHead" runat="server">
                                                 Appointment Time
                                             </th>
+                                            <th style="">Waiting</th>
+                                            <th style="">Bed / Ward</th>
+                                            <th style="">Scan</th>
+                                            <th style="">Result</th>
                                             <th style="" id="tokenHead" runat="server">
                                                 Token#
                                             </th>
@@ -80,6 +93,7 @@
                                             </th>
                                             <th style="width: 40px !important;">
                                             </th>
+                                            <th style="width: 40px !important;"></th>
                                         </tr>
                                     </thead>
                                     <tbody>
@@ -172,13 +186,19 @@
                         </asp:Repeater>
                         <asp:Repeater ID="RptCompleted" runat="server">
                             <HeaderTemplate>
-                                <table id="Table1" style="width: 100%;" border="0" cellspacing="0" cellpadding="2"
+                                <table id="Table2" style="width: 100%;" border="0" cellspacing="0" cellpadding="2"
                                     class="GridStyle">
                                     <thead>
                                         <tr class="HeaderStyle">
                                             <th style="width: 25px !important;">
                                                 Sl#
                                             </th>
+                                            <th style="">Patient No</th>
+                                            <th style="">Patient Name</th>
+                                            <th style="">Mobile</th>
+                                            <th style="">Procedure</th>
+                                            <th style="">Machine</th>
+                                            <th style="">Radiologist</th>
                                             <th style="" id="TdNurseHead" runat="server">
                                                 Nurse Name
                                             </th>
@@ -191,13 +211,16 @@
                                             <th style="" id="Td1" runat="server">
                                                 Completed Time
                                             </th>
+                                            <th style="">Bed / Ward</th>
                                             <th style="" id="tokenHead" runat="server">
                                                 Token#
                                             </th>
+                                            <th style="">Status</th>
                                             <th style="width: 40px !important;">
                                             </th>
                                             <th style="width: 40px !important;">
                                             </th>
+                                            <th style="width: 40px !important;"></th>
                                         </tr>
                                     </thead>
                                     <tbody>
