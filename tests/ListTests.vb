@@ -17,6 +17,7 @@ Public Class ListTests
         Assert.Contains("rptArrived", site.Row("SI1"))
         Assert.Contains("09:00", site.Row("SI1"))
         Assert.Contains("RptCompleted", site.Row("SI2"))
+        Assert.Contains("SetDatatable();", site.Html)
         Assert.Contains("11:00 AM", site.Row("SI2"))
         Assert.Contains("<option value=""E02"">MRI Scanner</option>", site.Html)
         Assert.Contains(">Computed Tomography</option>", site.Html)
@@ -98,6 +99,15 @@ Public Class ListTests
         Assert.Contains("_BilledButton", site.Html)
         Assert.Equal("B", site.Fields("ctl00$ContentPlaceHolder1$hidMode"))
         Assert.DoesNotContain("_tdheadBtn", site.Html)
+        Assert.Contains("$('.Tdcallpatient').show();", site.Html)
+        Try
+            Execute("UPDATE RADIOLOGY_PARAMETER SET CALL_PATIENT = 'N'")
+            site.SignIn()
+            Assert.Contains("$('.Tdcallpatient').hide();", site.Html)
+            Assert.DoesNotContain("$('.Tdcallpatient').show();", site.Html)
+        Finally
+            Execute("UPDATE RADIOLOGY_PARAMETER SET CALL_PATIENT = 'Y'")
+        End Try
     End Sub
 
     <Fact>

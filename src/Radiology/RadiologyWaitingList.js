@@ -98,7 +98,10 @@ function LookUp(txt, type, hidCode) {
     Ctl(hidCode).val('');
     var list = $(txt).siblings('.Lookup');
     if (!list.length) list = $('<div class="Lookup"></div>').appendTo($(txt).parent());
-    PageMethod('LoadAjax', { paramData: { Type: type, sFilter: $(txt).val() } }, function (html) { list.html(html).show(); });
+    var asked = $(txt).val();
+    PageMethod('LoadAjax', { paramData: { Type: type, sFilter: asked } }, function (html) {
+        if ($(txt).val() == asked) list.html(html).show();
+    });
 }
 
 function InsertRadiologist(name, code) {
