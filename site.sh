@@ -17,7 +17,7 @@ stop() {
 start() {
     stop
     dotnet build src/App.vbproj -nologo -v q || return 1
-    [ -d src/node_modules ] || (cd src && npm install --no-audit --no-fund) || return 1
+    [ -d src/node_modules ] || (cd src && npm ci --no-audit --no-fund) || return 1
     [ -f $db ] || sqlite3 $db < src/App_Data/schema.sql || return 1
     mkdir -p .run
     PATH="$PWD/stubs:$PATH" nohup fastcgi-mono-server4 /applications=/:"$PWD/src" \
