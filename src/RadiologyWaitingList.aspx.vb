@@ -47,7 +47,6 @@ Partial Class Radiology_RadiologyWaitingList
             HospitalSettingsDto = _objMember.GetHospitalSettings()
             hdnPacsLink.Value = HospitalSettingsDto.PacsLink
             hdnPacsUsname.Value = HospitalSettingsDto.PacsUserName
-            hdnPacspwd.Value = HospitalSettingsDto.PacsPassword
             hdnPacsLinkFormat.Value = HospitalSettingsDto.PacsLinkFormat
 
             hidCurDays.Value = New GenFunction().GetDateString(Date.Now.Date(), "dd/MM/yyyy")
@@ -382,13 +381,12 @@ Partial Class Radiology_RadiologyWaitingList
 
     Protected Sub btnrefreshs_ServerClick(sender As Object, e As EventArgs) Handles btnrefreshs.ServerClick
         Dim _date As Date = Nothing
-        _genFun.ConvertToDate(txtSelectedDates.Value, _date, "dd/MM/yyyy")
-        hidCurDays.Value = New GenFunction().GetDateString(_date, "dd/MM/yyyy")
-        txtSelectedDates.Value = New GenFunction().GetDateString(_date, "dd/MM/yyyy")
-        btnShowDates.Value = New GenFunction().GetDateString(_date, "dd MMM yyyy")
         If Not _genFun.ConvertToDate(txtSelectedDates.Value, _date, "dd/MM/yyyy") Then
             _genFun.ConvertToDate(_genFun.GetDateString(CDate(txtSelectedDates.Value), "dd/MM/yyyy"), _date, "dd/MM/yyyy")
         End If
+        hidCurDays.Value = New GenFunction().GetDateString(_date, "dd/MM/yyyy")
+        txtSelectedDates.Value = New GenFunction().GetDateString(_date, "dd/MM/yyyy")
+        btnShowDates.Value = New GenFunction().GetDateString(_date, "dd MMM yyyy")
         LoadWaitingPatients(_date, cmbMachine.SelectedValue, cmbRadiologist.SelectedValue)
         LoadCompletedPatients(_date, cmbMachine.SelectedValue, cmbRadiologist.SelectedValue)
     End Sub
@@ -411,6 +409,7 @@ Partial Class Radiology_RadiologyWaitingList
         Dim _genFun As New GenFunction
 
         Try
+            If IsNothing(System.Web.HttpContext.Current.Session("UserCode")) Then Return "Session Expired"
             Dim result As Object
             Dim bookingslno As String = data.Item("BookingSlno").ToString().Trim()
             Dim idcount As String = data.Item("BookingCount").ToString().Trim()
@@ -509,7 +508,7 @@ Partial Class Radiology_RadiologyWaitingList
             If Ptno.Trim.Length > 0 Then
                 If hdnPacsLink.Value.Trim.Length > 0 Then
                     If hdnPacsLinkFormat.Value = "Format-4" Then
-                        pacslink = hdnPacsLink.Value + "PatientID=" + Ptno + "&Username=" + hdnPacsUsname.Value + "&Password=" + hdnPacspwd.Value
+                        pacslink = hdnPacsLink.Value + "PatientID=" + Ptno + "&Username=" + hdnPacsUsname.Value + "&Password=" + New Cylaza.Mediware.CAS.Domain.SettingsBLL().GetHospitalSettings().PacsPassword
                         tdpacs.InnerHtml = "<a href='" + pacslink + "' " &
                                             IIf(Left(pacslink, 6).ToLower = "iemedi", "", " target='_blank' ") &
                                             " class='' style='color: rgb(9, 94, 162);text-decoration: none;padding: 5px;' title='PACS View'><img src='../Radiology/img/PACSViewer.png' alt='PACS View' height='24'/></a>"

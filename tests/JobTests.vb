@@ -71,10 +71,13 @@ Public Class JobTests
 
     <Fact>
     Public Sub ExpiredSessionIsSentToSignIn()
+        Dim slno As Long = AddItem("ES1", "P01", "E01", "D001", "C01", Date.Today.AddHours(8), Date.Today.AddHours(9))
         Dim site As New Site
         site.Get(Site.Page)
         Assert.Equal("/Login.aspx", site.Url)
         Assert.Contains("Session Expired", CStr(site.PageMethod("LoadAjax", "{""paramData"":{""Type"":""EntNurse"",""sFilter"":""a""}}")))
         Assert.Equal("E", site.PageMethod("CallPatient", "{""Ptid"":""CP1"",""EqCode"":""E02"",""token"":""T9""}"))
+        Assert.Equal("Session Expired", Mark(site, slno, "S"))
+        Assert.Equal("N", Execute("SELECT BDC_PROCESSED FROM BILL_DETAIL WHERE BMC_SLNO = @p0", slno))
     End Sub
 End Class

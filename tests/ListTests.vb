@@ -117,6 +117,7 @@ Public Class ListTests
         Dim site As New Site
         site.SignIn()
         Assert.Contains("<a href='http://pacs.hospital.local/viewer?PatientID=PL1&Username=radiology&Password=pacs'  target='_blank'", site.Row("PL1"))
+        Assert.Equal("", site.Fields("ctl00$ContentPlaceHolder1$hdnPacspwd"))
         Try
             Execute("UPDATE HOSPITAL_SETTINGS SET PACS_LINKFORMAT = 'Format-1'")
             site.SignIn()
