@@ -7,6 +7,7 @@ Imports System.Web.UI.HtmlControls
 Partial Class Radiology_RadiologyWaitingList
     Inherits System.Web.UI.Page
     Dim _genFun As New GenFunction
+    Dim _pacsPassword As String
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         _genFun.CheckSession()
@@ -297,6 +298,7 @@ Partial Class Radiology_RadiologyWaitingList
 
             Dim objgen As New Cylaza.Mediware.CAS.Domain.SettingsBLL
             BclsDto = objgen.GetHospitalSettings()
+            _pacsPassword = BclsDto.PacsPassword
 
             _table = _Rad.GetListOfPatients(AppDate, Session("HoCode"), "C", hidMode.Value, CmbCateory.SelectedValue, CmbCounter.SelectedValue)
 
@@ -508,7 +510,7 @@ Partial Class Radiology_RadiologyWaitingList
             If Ptno.Trim.Length > 0 Then
                 If hdnPacsLink.Value.Trim.Length > 0 Then
                     If hdnPacsLinkFormat.Value = "Format-4" Then
-                        pacslink = hdnPacsLink.Value + "PatientID=" + Ptno + "&Username=" + hdnPacsUsname.Value + "&Password=" + New Cylaza.Mediware.CAS.Domain.SettingsBLL().GetHospitalSettings().PacsPassword
+                        pacslink = hdnPacsLink.Value + "PatientID=" + Ptno + "&Username=" + hdnPacsUsname.Value + "&Password=" + _pacsPassword
                         tdpacs.InnerHtml = "<a href='" + pacslink + "' " &
                                             IIf(Left(pacslink, 6).ToLower = "iemedi", "", " target='_blank' ") &
                                             " class='' style='color: rgb(9, 94, 162);text-decoration: none;padding: 5px;' title='PACS View'><img src='../Radiology/img/PACSViewer.png' alt='PACS View' height='24'/></a>"
