@@ -198,8 +198,8 @@ Partial Class Radiology_RadiologyWaitingList
                             End If
                         Else
                             Dim wherestring As String = "[BOOK_CANCEL]='N'"
-                            If MachineCode.ToString() <> "0" Then wherestring += " AND [EQ_CODE]='" + MachineCode + "'"
-                            If Docode.ToString() <> "0" Then wherestring += " AND [DO_CODE]='" + Docode + "'"
+                            If MachineCode <> "0" Then wherestring += " AND [EQ_CODE]='" + MachineCode + "'"
+                            If Docode <> "0" Then wherestring += " AND [DO_CODE]='" + Docode + "'"
                             Dim table As New DataTable
                             If _table.Select(wherestring).Count > 0 Then
                                 table = _table.Select(wherestring).CopyToDataTable()
@@ -329,8 +329,8 @@ Partial Class Radiology_RadiologyWaitingList
                             End If
                         Else
                             Dim wherestring As String = "[BOOK_CANCEL]='N'"
-                            If MachineCode.ToString() <> "0" Then wherestring += " AND [EQ_CODE]='" + MachineCode + "'"
-                            If Docode.ToString() <> "0" Then wherestring += " AND [DO_CODE]='" + Docode + "'"
+                            If MachineCode <> "0" Then wherestring += " AND [EQ_CODE]='" + MachineCode + "'"
+                            If Docode <> "0" Then wherestring += " AND [DO_CODE]='" + Docode + "'"
                             Dim table As New DataTable
                             If _table.Select(wherestring).Count > 0 Then
                                 table = _table.Select(wherestring).CopyToDataTable()
@@ -413,14 +413,14 @@ Partial Class Radiology_RadiologyWaitingList
         Try
             If IsNothing(System.Web.HttpContext.Current.Session("UserCode")) Then Return "Session Expired"
             Dim result As Object
-            Dim bookingslno As String = data.Item("BookingSlno").ToString().Trim()
-            Dim idcount As String = data.Item("BookingCount").ToString().Trim()
+            Dim bookingslno As String = data.Item("BookingSlno").Trim()
+            Dim idcount As String = data.Item("BookingCount").Trim()
             Dim Dodcode, DocName, Nurcode, Nurename As String
-            Dim Mode As String = data.Item("Src").ToString().Trim()
-            Dodcode = data.Item("DoCode").ToString().Trim()
-            DocName = data.Item("DocName").ToString().Trim()
-            Nurcode = data.Item("NurCode").ToString().Trim()
-            Nurename = data.Item("NurName").ToString().Trim()
+            Dim Mode As String = data.Item("Src").Trim()
+            Dodcode = data.Item("DoCode").Trim()
+            DocName = data.Item("DocName").Trim()
+            Nurcode = data.Item("NurCode").Trim()
+            Nurename = data.Item("NurName").Trim()
 
             result = New Object
             result = New Cylaza.Mediware.CAS.Domain.RadiologyBLL().UpdateResultReady(bookingslno, idcount, CStr(System.Web.HttpContext.Current.Session("UserCode")), Dodcode, DocName, Nurcode, Nurename, Mode)
@@ -479,11 +479,11 @@ Partial Class Radiology_RadiologyWaitingList
             Select Case hidMode.Value
                 Case "A"
                 Case "B"
-                    If Not CStr(DirectCast(e.Item.FindControl("hidApptime"), HtmlInputHidden).Value) = "" Then
+                    If Not DirectCast(e.Item.FindControl("hidApptime"), HtmlInputHidden).Value = "" Then
 
                         row = DirectCast(e.Item.FindControl("trRow"), HtmlTableRow)
                         row.Attributes.Add("class", "AppointmentClass")
-                        row.Attributes.Add("title", "Appointment Time : " + CStr(DirectCast(e.Item.FindControl("hidApptime"), HtmlInputHidden).Value))
+                        row.Attributes.Add("title", "Appointment Time : " + DirectCast(e.Item.FindControl("hidApptime"), HtmlInputHidden).Value)
                     End If
             End Select
         End If
@@ -515,7 +515,7 @@ Partial Class Radiology_RadiologyWaitingList
                                             IIf(Left(pacslink, 6).ToLower = "iemedi", "", " target='_blank' ") &
                                             " class='' style='color: rgb(9, 94, 162);text-decoration: none;padding: 5px;' title='PACS View'><img src='../Radiology/img/PACSViewer.png' alt='PACS View' height='24'/></a>"
                     Else
-                        pacslink = hdnPacsLink.Value + Ptno.ToString().Trim()
+                        pacslink = hdnPacsLink.Value + Ptno.Trim()
                         tdpacs.InnerHtml = "<a href='" + pacslink + "' " &
                                             IIf(Left(pacslink, 6).ToLower = "iemedi", "", " target='_blank' ") &
                                             " class='' style='color: rgb(9, 94, 162);text-decoration: none;padding: 5px;' title='PACS View'><img src='../Radiology/img/PACSViewer.png' alt='PACS View' height='24'/></a>"
@@ -527,12 +527,12 @@ Partial Class Radiology_RadiologyWaitingList
             Select Case hidMode.Value
                 Case "A"
                 Case "B"
-                    If Not CStr(DirectCast(e.Item.FindControl("hidApptime"), HtmlInputHidden).Value) = "" Then
+                    If Not DirectCast(e.Item.FindControl("hidApptime"), HtmlInputHidden).Value = "" Then
                         Dim row As System.Web.UI.HtmlControls.HtmlTableRow
 
                         row = DirectCast(e.Item.FindControl("trRow"), HtmlTableRow)
                         row.Attributes.Add("class", "AppointmentClass")
-                        row.Attributes.Add("title", "Appointment Time : " + CStr(DirectCast(e.Item.FindControl("hidApptime"), HtmlInputHidden).Value))
+                        row.Attributes.Add("title", "Appointment Time : " + DirectCast(e.Item.FindControl("hidApptime"), HtmlInputHidden).Value)
                     End If
             End Select
         End If
