@@ -50,7 +50,7 @@ Partial Class Radiology_RadiologyWaitingList
             hdnPacsUsname.Value = HospitalSettingsDto.PacsUserName
             hdnPacsLinkFormat.Value = HospitalSettingsDto.PacsLinkFormat
 
-            hidCurDays.Value = New GenFunction().GetDateString(Date.Now.Date(), "dd/MM/yyyy")
+            hidCurDays.Value = _genFun.GetDateString(Date.Now.Date(), "dd/MM/yyyy")
             txtSelectedDates.Value = Date.Now.Date().ToString("dd/MM/yyyy")
             btnShowDates.Value = Date.Now.Date().ToString("dd MMM yyyy")
             LoadWaitingPatients(Date.Now.Date(), cmbMachine.SelectedValue, cmbRadiologist.SelectedValue)
@@ -356,7 +356,6 @@ Partial Class Radiology_RadiologyWaitingList
 
                     Else
                         Utable = _table
-                        Utable = _table
                         Utable.Columns.Add("PtImgPAth")
                         'Add PtImgPAth'
                         For Each row As DataRow In Utable.Rows
@@ -386,9 +385,9 @@ Partial Class Radiology_RadiologyWaitingList
         If Not _genFun.ConvertToDate(txtSelectedDates.Value, _date, "dd/MM/yyyy") Then
             _genFun.ConvertToDate(_genFun.GetDateString(CDate(txtSelectedDates.Value), "dd/MM/yyyy"), _date, "dd/MM/yyyy")
         End If
-        hidCurDays.Value = New GenFunction().GetDateString(_date, "dd/MM/yyyy")
-        txtSelectedDates.Value = New GenFunction().GetDateString(_date, "dd/MM/yyyy")
-        btnShowDates.Value = New GenFunction().GetDateString(_date, "dd MMM yyyy")
+        hidCurDays.Value = _genFun.GetDateString(_date, "dd/MM/yyyy")
+        txtSelectedDates.Value = _genFun.GetDateString(_date, "dd/MM/yyyy")
+        btnShowDates.Value = _genFun.GetDateString(_date, "dd MMM yyyy")
         LoadWaitingPatients(_date, cmbMachine.SelectedValue, cmbRadiologist.SelectedValue)
         LoadCompletedPatients(_date, cmbMachine.SelectedValue, cmbRadiologist.SelectedValue)
     End Sub
@@ -422,7 +421,6 @@ Partial Class Radiology_RadiologyWaitingList
             Nurcode = data.Item("NurCode").Trim()
             Nurename = data.Item("NurName").Trim()
 
-            result = New Object
             result = New Cylaza.Mediware.CAS.Domain.RadiologyBLL().UpdateResultReady(bookingslno, idcount, CStr(System.Web.HttpContext.Current.Session("UserCode")), Dodcode, DocName, Nurcode, Nurename, Mode)
 
             If TypeOf (result) Is Boolean Then
@@ -562,12 +560,9 @@ Partial Class Radiology_RadiologyWaitingList
         Try
             Dim _objrad As New Cylaza.Mediware.CAS.Domain.RadiologyBLL
             Dim value As Boolean
-            Dim Pseq As String
-            Dim _dtrad As New Cylaza.Mediware.CAS.Core.RadiologyParameterDTO
             If IsNothing(System.Web.HttpContext.Current.Session("UserCode")) Then
                 Return "E"
             Else
-                Dim UserCode As String = HttpContext.Current.Session("UserCode")
                 Dim HoCode As String = CStr(HttpContext.Current.Session("HoCode"))
                 Dim dr As DataTable
                 dr = _objrad.GetRoom(HoCode, EqCode)
