@@ -564,11 +564,11 @@ Partial Class Radiology_RadiologyWaitingList
                 Return "E"
             Else
                 Dim HoCode As String = CStr(HttpContext.Current.Session("HoCode"))
-                Dim dr As DataTable
-                dr = _objrad.GetRoom(HoCode, EqCode)
-                If dr.Rows.Count > 0 Then
+                Dim dt As DataTable
+                dt = _objrad.GetRoom(HoCode, EqCode)
+                If dt.Rows.Count > 0 Then
                     Dim sincno As Object
-                    sincno = dr.Rows(0)("TRN_SLNO")
+                    sincno = dt.Rows(0)("TRN_SLNO")
                     value = _objrad.TV_SavePatient(Ptid, EqCode, sincno, token)
                     If value = True Then
                         Return "S"
@@ -597,8 +597,8 @@ Partial Class Radiology_RadiologyWaitingList
             Dim pdcode As String = paramData.Item("pdCode")
             Dim Ptid As String = paramData.Item("ptid")
 
-            Dim _Cssd As New Cylaza.Mediware.CAS.Domain.RadiologyBLL
-            _Table = _Cssd.getmappedequipments(pdcode)
+            Dim _Rad As New Cylaza.Mediware.CAS.Domain.RadiologyBLL
+            _Table = _Rad.getmappedequipments(pdcode)
 
             If _Table.Rows.Count > 0 Then
 
