@@ -486,14 +486,13 @@ Partial Class Radiology_RadiologyWaitingList
             End Select
         End If
 
-        If e.Item.ItemType <> ListItemType.Footer Then
+        If e.Item.ItemType = ListItemType.Footer Then Return
         Select Case hidMode.Value
             Case "A"
                 DirectCast(e.Item.FindControl("TdNurseHead"), HtmlTableCell).Visible = False
             Case "B"
                 DirectCast(e.Item.FindControl("TdNurseHead"), HtmlTableCell).Visible = True
         End Select
-        End If
     End Sub
 
     Protected Sub RptCompleted_ItemDataBound(sender As Object, e As System.Web.UI.WebControls.RepeaterItemEventArgs) Handles RptCompleted.ItemDataBound
@@ -544,14 +543,13 @@ Partial Class Radiology_RadiologyWaitingList
             End Select
         End If
 
-        If e.Item.ItemType <> ListItemType.Footer Then
+        If e.Item.ItemType = ListItemType.Footer Then Return
         Select Case hidMode.Value
             Case "A"
                 DirectCast(e.Item.FindControl("TdNurseHead"), HtmlTableCell).Visible = False
             Case "B"
                 DirectCast(e.Item.FindControl("TdNurseHead"), HtmlTableCell).Visible = True
         End Select
-        End If
 
     End Sub
 
