@@ -1,7 +1,7 @@
 Imports Xunit
 
 'The page methods behind the scan, result, call and look-up clicks.
-Public Class JobTests
+Public Class PageMethodTests
     Private Shared Function Mark(ByVal site As Site, ByVal slno As Long, ByVal src As String, Optional ByVal doCode As String = "",
                                  Optional ByVal docName As String = "", Optional ByVal nurCode As String = "", Optional ByVal nurName As String = "") As Object
         Return site.PageMethod("MarkResultReady", String.Format("{{""data"":{{""BookingSlno"":""{0}"",""BookingCount"":""1"",""Src"":""{1}"",""DoCode"":""{2}""," +
